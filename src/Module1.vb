@@ -19,19 +19,19 @@ Module Module1
       End If
     Next s
 
-    Dim str As String = String.Empty
-    str = CType(My.Computer.Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall\{5DC11B90-9F52-423B-B6BA-40CBC5348159}_is1", "InstallLocation", String.Empty), String)
-    str = str & "\ChineseBuddy.exe"
+    Dim installedPath As String = String.Empty
+    installedPath = CType(My.Computer.Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall\{5DC11B90-9F52-423B-B6BA-40CBC5348159}_is1", "InstallLocation", String.Empty), String)
+    installedPath = installedPath & "\ChineseBuddy.exe"
 
     ' If neither path exists, nothing runs and no error is shown.
-    If System.IO.File.Exists(str) Then
-      RunMyExe(str, cmd)
+    If System.IO.File.Exists(installedPath) Then
+      RunMyExe(installedPath, cmd)
     Else
-      Dim str2 As String = Application.StartupPath
-      str2 = str2 & "\ChineseBuddy.exe"
+      Dim localPath As String = Application.StartupPath
+      localPath = localPath & "\ChineseBuddy.exe"
 
-      If System.IO.File.Exists(str2) Then
-        RunMyExe(str2, cmd)
+      If System.IO.File.Exists(localPath) Then
+        RunMyExe(localPath, cmd)
       End If
     End If
 
