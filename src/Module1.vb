@@ -19,8 +19,7 @@ Module Module1
       End If
     Next s
 
-    Dim installedPath As String = String.Empty
-    installedPath = CType(My.Computer.Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall\{5DC11B90-9F52-423B-B6BA-40CBC5348159}_is1", "InstallLocation", String.Empty), String)
+    Dim installedPath As String = My.Computer.Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall\{5DC11B90-9F52-423B-B6BA-40CBC5348159}_is1", "InstallLocation", String.Empty)
     installedPath = installedPath & "\ChineseBuddy.exe"
 
     ' If neither path exists, nothing runs and no error is shown.
